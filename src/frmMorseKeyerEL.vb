@@ -393,7 +393,7 @@ Public Class frmMorseKeyerEL
 		HostMode = True					'Turn on host mode
 
 		TimeDelay(0.5, True)			   'Allow some time for the WinKeyer to switch to Host mode
-		Dim byteBuffer(16) As Byte
+		Dim byteBuffer(15) As Byte
 		byteBuffer(0) = WinKeyer_LoadDefaults(0)			 'Load defaults
 		byteBuffer(1) = b00000000							 'Mode register
 		If UseSpeedPot Then byteBuffer(2) = 0 Else byteBuffer(2) = CWspeed				 'If using speed pot, set speed setting to 00 (wpm); if not, set to CWspeed value
