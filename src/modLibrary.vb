@@ -21,7 +21,7 @@ Module modLibrary
    ''' shows VersionFields of its fields, so 2 gives "1.0".
    ''' </summary>
    Friend Sub InitializeProgramInfo(ByVal VersionFields As Integer)
-      With My.Application.Info
+      With New ApplicationServices.AssemblyInfo(GetType(modLibrary).Assembly)
          MyName = .AssemblyName
          MyVersion = .Version.ToString(VersionFields)
          MyCopyright = .Copyright
