@@ -171,9 +171,12 @@ Public Class ToolStripNumericUpDown
 
    Public Sub New()
       MyBase.New(New NumericUpDown)
-      AutoSize = False
-      Width = 45
    End Sub
+
+   Public Overrides Function GetPreferredSize(ByVal constrainingSize As Size) As Size
+      ' Wide enough for two digits beside the arrows.
+      Return New Size(45, MyBase.GetPreferredSize(constrainingSize).Height)
+   End Function
 
    Private ReadOnly Property Spinner() As NumericUpDown
       Get
