@@ -14,9 +14,16 @@ Public Class KeyerFixture
     Friend ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "mkekeyer" & Guid.NewGuid.ToString("N"))
     Private ReadOnly LogFile As String = IO.Path.Combine(Folder, "winkeyer.log")
     Private ReadOnly Socats As New List(Of Process)
-    Private ReadOnly UiThread As Thread
+    Private UiThread As Thread
 
     Public Sub New()
+        Me.New(False)
+    End Sub
+
+    ''' <summary>
+    ''' A first run has no port, no callsign and no profiles file, and is not waited for.
+    ''' </summary>
+    Protected Sub New(ByVal FirstRun As Boolean)
         Dim root As String = RepositoryRoot()
         IO.Directory.CreateDirectory(Folder)
         ' The program's data folder is the one it runs from: a fresh setup file and profiles file.
@@ -24,6 +31,12 @@ Public Class KeyerFixture
         SetupFileName = MyDataPath & "MorseKeyerEL.xml"
         IO.File.Copy(IO.Path.Combine(root, "src", "MorseKeyerEL.xml"), SetupFileName, True)
         LoadXMLdata(SetupFileName, dsSetup, Nothing)
+        IO.File.Delete(MyDataPath & "Profiles.xml")
+        If Not FirstRun Then CreateTestProfile()
+        StartProgram(IO.Path.Combine(root, "stubs", "WinKeyer", "bin", "Debug", "net10.0", "WinKeyerStandIn.dll"), FirstRun)
+    End Sub
+
+    Private Sub CreateTestProfile()
         WinKeyerPort = "COM3"
         InputPort = "COM4"
         MyCall = "X0XYZ"
@@ -45,8 +58,9 @@ Public Class KeyerFixture
         profile.Messages(3).ButtonLabel = "LONG"
         profile.Messages(3).Message = "PARIS PARIS PARIS PARIS PARIS PARIS"
         SaveProfile(profile, dsProfiles)
+    End Sub
 
-        Dim standIn As String = IO.Path.Combine(root, "stubs", "WinKeyer", "bin", "Debug", "net10.0", "WinKeyerStandIn.dll")
+    Private Sub StartProgram(ByVal standIn As String, ByVal FirstRun As Boolean)
         StartSocat("pty,raw,echo=0,link=COM3 EXEC:'dotnet " & standIn & " 0.5' 2>" & LogFile)
         StartSocat("pty,raw,echo=0,link=COM4 pty,raw,echo=0,link=COM4.peer")
         Do Until IO.File.Exists(IO.Path.Combine(Folder, "COM3")) And IO.File.Exists(IO.Path.Combine(Folder, "COM4.peer"))
@@ -60,7 +74,7 @@ Public Class KeyerFixture
                               End Sub)
         UiThread.SetApartmentState(ApartmentState.STA)
         UiThread.Start()
-        WaitFor(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated AndAlso Not CBool(Run(Function() Field("IsStartUp"))), 60)
+        If Not FirstRun Then WaitFor(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated AndAlso Not CBool(Run(Function() Field("IsStartUp"))), 60)
     End Sub
 
     Friend Shared Function RepositoryRoot() As String

@@ -333,3 +333,43 @@ Public Class ExitTests
         Assert.Equal(New Point(40, 50), MainWindowPosition)
     End Sub
 End Class
+
+Public Class FirstRunFixture
+    Inherits KeyerFixture
+
+    Public Sub New()
+        MyBase.New(True)
+    End Sub
+End Class
+
+Public Class FirstRunTests
+    Implements IClassFixture(Of FirstRunFixture)
+
+    Private ReadOnly K As KeyerFixture
+
+    Public Sub New(ByVal fixture As FirstRunFixture)
+        K = fixture
+    End Sub
+
+    <Fact>
+    Public Sub Jobs1And2_FirstRunAsksForPortAndCallsignThenStarts()
+        Dim dlg As dlgStartup = Nothing
+        K.WaitFor(Function()
+                      If K.Form Is Nothing OrElse Not K.Form.IsHandleCreated Then Return False
+                      dlg = K.Run(Function() Application.OpenForms.OfType(Of dlgStartup).FirstOrDefault)
+                      Return dlg IsNot Nothing AndAlso CBool(K.Run(Function() dlg.Visible))
+                  End Function, 30, "dlgStartup")
+        K.Run(Sub()
+                  dlg.cboPort.SelectedItem = "COM3"
+                  dlg.txtCall.Text = "x0xyz"
+                  dlg.btnOK.PerformClick()
+              End Sub)
+        K.WaitForLines(0, "HostOpen", "LoadDefaults*", "SetWK1", "GetSpeedPot")
+        K.WaitFor(Function() Not CBool(K.Run(Function() K.Field("IsStartUp"))), 10, "start-up")
+        Assert.True(IO.File.Exists(MyDataPath & "Profiles.xml"))
+        Assert.Equal(New String() {"Default"}, ProfileList)
+        Assert.True(LoadXMLdata(SetupFileName, dsSetup, Nothing))
+        Assert.Equal("COM3", WinKeyerPort)
+        Assert.Equal("X0XYZ", MyCall)
+    End Sub
+End Class
