@@ -5,9 +5,8 @@ Public Class dlgEditProfiles
     Private ButtonNr As Integer = -1
 
     Private Sub dlgEditProfiles_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Save the location of the profile editing window.
+        ' Save the location of the profile editing window; the property writes the setup file.
         EditProfilesWindowPosition = Location
-        SaveXMLdata(SetupFileName, dsSetup, "")
     End Sub
 
     Private Sub dlgEditProfiles_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

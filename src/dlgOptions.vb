@@ -1,9 +1,8 @@
 Public Class dlgOptions
 
     Private Sub dlgOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Save the location of the options window.
+        ' Save the location of the options window; the property writes the setup file.
         OptionsWindowPosition = Location
-        SaveXMLdata(SetupFileName, dsSetup, "")
     End Sub
 
     Private Sub dlgOptions_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
