@@ -32,6 +32,7 @@ Public Class dlgEditProfiles
         nudSpeed.Value = Math.Min(Math.Max(Profile.Speed, nudSpeed.Minimum), nudSpeed.Maximum)
         ButtonNr = -1
         lstButtons.SelectedIndex = 0
+        If ButtonNr < 0 Then lstButtons_SelectedIndexChanged(lstButtons, EventArgs.Empty) ' F1 was already chosen: no event came
     End Sub
 
     ''' <summary>

@@ -477,6 +477,7 @@ Public Class frmMorseKeyerEL
 				Do While WinkeyerIsBusy()				'Wait for WinKeyer to become available
 					Application.DoEvents()
 				Loop
+				If RepeatMsgNr = -1 Then Exit Do		  'Stopped while waiting
 
 				SendMessage(MsgNr)						  'Send message
 				TimeDelay(RepeatDelay, True)			   'Pause during repeat delay

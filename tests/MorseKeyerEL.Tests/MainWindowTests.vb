@@ -59,7 +59,6 @@ Public Class MainWindowTests
                       dlg.btnNew.PerformClick()
                       dlg.txtProfileName.Text = strName
                       dlg.nudSpeed.Value = 33
-                      dlg.lstButtons.SelectedIndex = 0
                       dlg.txtButton.Text = "CQ"
                       dlg.rtbMessage.Text = "CQ SPRINT"
                       dlg.lstButtons.SelectedIndex = 1
@@ -70,6 +69,13 @@ Public Class MainWindowTests
                   dlg.lstProfiles.SelectedItem = "Gone"
                   dlg.btnDelete.PerformClick()
               End Sub)
+        ' A chosen profile shows its own F1.
+        For Each pair As String() In {New String() {"Default", "{MYCALL}"}, New String() {"Sprint", "CQ SPRINT"}}
+            Assert.Equal(pair(1), K.Run(Function()
+                                            dlg.lstProfiles.SelectedItem = pair(0)
+                                            Return dlg.rtbMessage.Text
+                                        End Function))
+        Next pair
         ' A profile with no name is refused.
         Dim refused As Object() = K.Run(Function()
                                             dlg.btnNew.PerformClick()
@@ -83,6 +89,7 @@ Public Class MainWindowTests
         Dim n As Integer = K.Lines.Length
         SelectProfile("Sprint")
         K.WaitForLines(n, "SetSpeed 33")
+        Assert.Equal("CQ", K.Run(Function() K.Form.btnMessage01.Text))
         Assert.Equal("TU", K.Run(Function() K.Form.btnMessage02.Text))
         PressKey(Keys.F2)
         K.WaitForLines(n, "text:  TU ", "MergeLetters SK")
@@ -186,36 +193,66 @@ Public Class MainWindowTests
         K.WaitForLines(n, "text:  DL1ABC")
     End Sub
 
+    Private Function KeyerIsBusy() As Boolean
+        Return (CByte(K.GetProperty("WinkeyerStatus")) And &H4) <> 0
+    End Function
+
+    ''' <summary>
+    ''' Presses a key while no status answer is on its way, so that an answer from before the
+    ''' message, "not busy", cannot end it at once.
+    ''' </summary>
+    Private Sub PressKeyBetweenPolls(ByVal key As Keys)
+        K.Run(Sub() K.Form.tmrMain.Enabled = False)
+        Threading.Thread.Sleep(200)
+        PressKey(key)
+        K.Run(Sub() K.Form.tmrMain.Enabled = True)
+    End Sub
+
+    ''' <summary>
+    ''' Stops a repeat and checks that nothing more of it is keyed: once the repeat has ended, a
+    ''' typed Z is the next text the stand-in keys after the stop's ClearBuffer.
+    ''' </summary>
+    Private Sub StopRepeat(ByVal repeat As IAsyncResult, ByVal stopper As Action)
+        Dim n As Integer = K.Lines.Length
+        stopper()
+        K.WaitFor(Function() repeat.IsCompleted, 10, "repeat ended")
+        Assert.Equal(-1S, K.Field("RepeatMsgNr"))
+        K.Run(Sub() K.Form.rtbBuffer.Text = "Z")
+        K.CallForm("rtbBuffer_KeyDown", K.Form.rtbBuffer, New KeyEventArgs(Keys.Enter))
+        K.WaitFor(Function() K.Lines.Skip(n).Any(Function(l) l.StartsWith("text:") And l.EndsWith("Z")), 20, "text: Z")
+        Assert.Equal("text: Z", K.Lines.Skip(n).SkipWhile(Function(l) l <> "ClearBuffer").First(Function(l) l.StartsWith("text:")))
+    End Sub
+
     <Fact>
     Public Sub Job6_MessageIsRepeatedUntilStopped()
         RepeatDelay = 1
         Dim n As Integer = K.Lines.Length
-        K.Run(Sub() K.Form.BeginInvoke(Sub() K.CallForm("frmMorseKeyer_KeyDown", K.Form, New KeyEventArgs(Keys.F3 Or Keys.Alt))))
+        Dim repeat As IAsyncResult = K.Run(Function() K.Form.BeginInvoke(Sub() K.CallForm("frmMorseKeyer_KeyDown", K.Form, New KeyEventArgs(Keys.F3 Or Keys.Alt))))
         K.WaitForLines(n, "text:  E", "RequestWinkeyerStatus", "text:  E")
         Assert.Equal(2S, K.Field("RepeatMsgNr"))
-        K.WaitFor(Function() K.Run(Function() K.Form.btnMessage03.BackColor) = Color.Yellow, 5)
-        PressKey(Keys.Escape)
-        Assert.Equal(-1S, K.Field("RepeatMsgNr"))
-        ' Right click repeats too, while Repeat is on; a second right click stops it.
-        n = K.Lines.Length
-        K.Run(Sub() K.Form.BeginInvoke(Sub() ClickButton("btnMessage03", MouseButtons.Right)))
-        K.WaitForLines(n, "text:  E", "RequestWinkeyerStatus", "text:  E")
-        ClickButton("btnMessage03", MouseButtons.Right)
-        Assert.Equal(-1S, K.Field("RepeatMsgNr"))
+        StopRepeat(repeat, Sub() PressKey(Keys.Escape))
+        ' Right click repeats too, while Repeat is on. A second right click while the repeat waits
+        ' for the keyer to finish the long message stops it.
+        K.WaitFor(Function() Not KeyerIsBusy(), 5, "idle")
+        repeat = K.Run(Function() K.Form.BeginInvoke(Sub() ClickButton("btnMessage04", MouseButtons.Right)))
+        K.WaitFor(AddressOf KeyerIsBusy, 5, "busy")
+        Assert.Equal(3S, K.Field("RepeatMsgNr"))
+        Threading.Thread.Sleep(1500)
+        StopRepeat(repeat, Sub() ClickButton("btnMessage04", MouseButtons.Right))
     End Sub
 
     <Fact>
     Public Sub Job7_SendingIsStoppedByAbortAndByItsOwnKey()
         For Each stopper As Action In {Sub() PressKey(Keys.F4), Sub() ClickButton("btnMessage04", MouseButtons.Left), Sub() K.Run(Sub() K.Form.btnAbort.PerformClick()), Sub() PressKey(Keys.Escape)}
             Dim n As Integer = K.Lines.Length
-            PressKey(Keys.F4)
+            PressKeyBetweenPolls(Keys.F4)
+            K.WaitFor(AddressOf KeyerIsBusy, 5, "busy")
             Assert.Equal(3S, K.GetProperty("CurrentMessage"))
-            K.WaitFor(Function() (CByte(K.GetProperty("WinkeyerStatus")) And &H4) <> 0, 5, "busy")
             Threading.Thread.Sleep(1000)
             stopper()
             K.WaitForLines(n, "text:  P*", "ClearBuffer")
             Assert.Equal(-1S, K.GetProperty("CurrentMessage"))
-            Assert.True(Array.Find(K.Lines, Function(l) l.StartsWith("text:  P")).Length < 40)
+            Assert.True(K.Lines.Skip(n).First(Function(l) l.StartsWith("text:  P")).Length < 40)
         Next stopper
     End Sub
 
@@ -286,12 +323,15 @@ Public Class MainWindowTests
             peer.Flush()
             K.WaitForLines(n, "ClearBuffer", "text: NR")
             ' The keyer's status answers are echoed to the input port.
-            Dim b As Integer
-            For i As Integer = 1 To 10000
-                b = peer.ReadByte()
-                If (b And &HC0) = &HC0 Then Exit For
-            Next i
-            Assert.Equal(&HC0, b And &HC0)
+            Dim echo As Threading.Tasks.Task(Of Integer) = Threading.Tasks.Task.Run(Function()
+                                                                                       Dim b As Integer
+                                                                                       Do
+                                                                                           b = peer.ReadByte()
+                                                                                       Loop Until b < 0 OrElse (b And &HC0) = &HC0
+                                                                                       Return b
+                                                                                   End Function)
+            Assert.True(echo.Wait(10000), "No status byte came back.")
+            Assert.InRange(echo.Result, &HC0, &HFF)
         End Using
     End Sub
 

@@ -51,7 +51,7 @@ Public Class ModuleTests
         Assert.Equal(New Byte() {&H1B}, WinKeyer_MergeLetters)
         Assert.Equal(New Byte() {&H15}, WinKeyer_RequestWinkeyerStatus)
         Dim dr() As DataRow = dsSetup.Tables("Commands").Select("CommandName = 'ClearBuffer'")
-        dr(0).Delete()
+        dsSetup.Tables("Commands").Rows.Remove(dr(0))
         Assert.Empty(WinKeyer_ClearBuffer)
     End Sub
 
