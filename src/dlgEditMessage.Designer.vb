@@ -139,7 +139,7 @@ Partial Class dlgEditMessage
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "dlgEditMessage"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "X0XYZ MorseKeyerEL - Quick Edit Message"
         Me.TableLayoutPanel1.ResumeLayout(False)
         Me.ResumeLayout(False)

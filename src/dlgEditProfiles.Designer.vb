@@ -176,7 +176,7 @@ Partial Class dlgEditProfiles
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Text = "MorseKeyerEL - Edit Profiles"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.BackColor = System.Drawing.Color.Khaki
         Me.CancelButton = Me.btnClose
         Me.Controls.Add(Me.lblProfiles)

@@ -267,7 +267,7 @@ Partial Class dlgOptions
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Text = "MorseKeyerEL - Options"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.BackColor = System.Drawing.Color.Khaki
         Me.AcceptButton = Me.btnOK
         Me.CancelButton = Me.btnCancel

@@ -55,7 +55,7 @@ Partial Class frmHelp
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Text = "Help"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.AcceptButton = Me.btnClose
         Me.CancelButton = Me.btnClose
         Me.Controls.Add(Me.txtHelp)

@@ -1022,7 +1022,7 @@ Public Class frmMorseKeyerEL
 		End If
 
 		Dim strSpeedButton As String = "Speed Pot = " & SpeedPotSpeed
-		If tsbtnSpeedPot.Text <> strSpeedButton Then tsbtnSpeedPot.Text = strSpeedButton
+		If tsbtnSpeedPot.Text <> strSpeedButton Then tsbtnSpeedPot.Text = strSpeedButton : tsMain.PerformLayout()		'Mono leaves the right-hand items out of the layout its text change starts
 		Dim strSpeed As String = TitleText & " -- " & CurrentProfile.Name
 		If UseSpeedPot Then
 			strSpeed += " -- CW Speed = " & SpeedPotSpeed & " wpm"

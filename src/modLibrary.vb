@@ -122,12 +122,17 @@ Module modLibrary
       End Try
    End Sub
 
+   ' The C library's _exit: ends the process without running finalizers.
+   Private Declare Sub ExitProcessNow Lib "libc" Alias "_exit" (ByVal Status As Integer)
+
    ''' <summary>
-   ''' Ends the program here and now; it does not return.
+   ''' Ends the program here and now; it does not return. On Mono, End runs the forms' finalizers
+   ''' after the display is gone and they fail, so there the process ends at once.
    ''' </summary>
    Friend Sub ExitProgram(ByVal ShowDonationScreen As Boolean)
       ExitInProgress = True
       If ShowDonationScreen Then DisplayDonationScreen(False, False)
+      If Type.GetType("Mono.Runtime") IsNot Nothing Then ExitProcessNow(0)
       End
    End Sub
 

@@ -98,6 +98,11 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Job13_OptionsAreStoredAndTheKeyerReinitialised()
         Try
+            ' Options stands on the toolbar, clear of the other items.
+            K.WaitFor(Function() K.Run(Function()
+                                           Dim opt As ToolStripItem = K.Form.tsMain.Items("tsbtnOptions")
+                                           Return K.Form.tsMain.ClientRectangle.Contains(opt.Bounds) AndAlso Not K.Form.tsMain.Items.Cast(Of ToolStripItem).Any(Function(i) i IsNot opt AndAlso i.Bounds.IntersectsWith(opt.Bounds))
+                                       End Function), 5, "Options on the toolbar")
             Dim dlg As dlgOptions = OpenDialog(Of dlgOptions)("tsbtnOptions")
             Dim n As Integer = K.Lines.Length
             K.Run(Sub()
@@ -105,6 +110,7 @@ Public Class MainWindowTests
                       dlg.chkRepeatOn.Checked = True
                       dlg.nudRepeatDelay.Value = 2
                       dlg.cboInputBaud.SelectedItem = 4800
+                      dlg.Location = New Point(120, 90)
                       dlg.btnOK.PerformClick()
                   End Sub)
             K.WaitForLines(n, "HostClose", "HostOpen", "LoadDefaults*", "SetWK1")
@@ -113,8 +119,9 @@ Public Class MainWindowTests
             Assert.Equal(2, RepeatDelay)
             Assert.Equal(4800, InputPortInfo.Baud)
             Assert.Equal("COM3", WinKeyerPort)
-            ' A bad port name is refused, and Cancel changes nothing.
+            ' The dialog reopens where it was closed. A bad port name is refused, and Cancel changes nothing.
             dlg = OpenDialog(Of dlgOptions)("tsbtnOptions")
+            Assert.Equal(New Point(120, 90), K.Run(Function() dlg.Location))
             Dim valid As Boolean = K.Run(Function()
                                              dlg.cboWinKeyerPort.Text = "LPT1"
                                              dlg.txtMyCall.Text = "W1XYZ"
