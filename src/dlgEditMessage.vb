@@ -19,9 +19,9 @@ Public Class dlgEditMessage
     Private Sub dlgEditMessage_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown, lblMessage.MouseDown, lblButton.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Capture keeps mouse moves coming while the cursor runs ahead of the window between
-            ' events.
+            ' events. They come to the form, so the start point is kept in form coordinates.
             Capture = True
-            m_DragStart = e.Location
+            m_DragStart = PointToClient(sender.PointToScreen(e.Location))
             m_Dragging = True
         End If
     End Sub
@@ -31,7 +31,8 @@ Public Class dlgEditMessage
             ' The form moves by the cursor's offset from the drag start, so the grabbed point
             ' stays under the cursor and each move reports only a small offset. For example, a
             ' press at (40,20) and a move to (45,18) shift the form by (5,-2).
-            Location += New Size(e.Location.X - m_DragStart.X, e.Location.Y - m_DragStart.Y)
+            Dim ptCursor As Point = PointToClient(sender.PointToScreen(e.Location))
+            Location += New Size(ptCursor.X - m_DragStart.X, ptCursor.Y - m_DragStart.Y)
         End If
     End Sub
 

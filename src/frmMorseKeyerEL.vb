@@ -91,9 +91,11 @@ Public Class frmMorseKeyerEL
 			If value Then
 				ReDim RcvdData(-1)
 				SendData(WinKeyer_HostOpen)
-				Do While RcvdData.Length = 0				'Wait for WinKeyer revision code
+				Dim WaitUntil As Date = Now.AddSeconds(2)
+				Do While RcvdData.Length = 0 And Now < WaitUntil				'Wait for WinKeyer revision code
 					Application.DoEvents()
 				Loop
+				If RcvdData.Length = 0 Then Exit Property				'No answer (port closed or keyer silent): host mode stays off
 				RevisionCode = RcvdData(0)
 				ReDim RcvdData(-1)
 				tsbtnWinKeyer.BackColor = Color.PaleGreen
@@ -211,9 +213,9 @@ Public Class frmMorseKeyerEL
 			strMacro = Replace(strMacro, "}", "")
 			byteData(0) = WinKeyer_BufferedSpeedChange(0)
 			If UseSpeedPot Then
-				byteData(1) = SpeedPotSpeed - Val(strMacro)
+				byteData(1) = Math.Max(SpeedPotSpeed - Val(strMacro), 5)
 			Else
-				byteData(1) = CWspeed - Val(strMacro)
+				byteData(1) = Math.Max(CWspeed - Val(strMacro), 5)
 			End If
 			If byteData(1) < 5 Then byteData(1) = 5
 
@@ -530,6 +532,7 @@ Public Class frmMorseKeyerEL
 			End If
 
 			Do While SendingBuffer
+				SendBuffer()							'Pressed while the buffer is sent, whose loop can't resume until this returns: send the rest first
 			Loop
 
 			Dim strMessage As String = CurrentProfile.Messages(MsgNr).Message
@@ -544,7 +547,8 @@ Public Class frmMorseKeyerEL
 
 			Do While InStr(strMessage, "{") > 0									   'Process each message segment
 				Pos1 = InStr(strMessage, "{")
-				Pos2 = InStr(strMessage, "}")
+				Pos2 = InStr(Pos1, strMessage, "}")
+				If Pos2 = 0 Then Exit Do			'No closing brace: the rest is sent as text
 				segLength = Pos2 - Pos1 + 1
 
 				strPre = Mid(strMessage, 1, Pos1 - 1)
@@ -946,7 +950,7 @@ Public Class frmMorseKeyerEL
 				Dim byteData() As Byte
 				Do While comInput.BytesToRead > 0					   'Get incoming data from external source
 					ReDim Preserve byteData(comInput.BytesToRead - 1)
-					comInput.Read(byteData, 0, comInput.BytesToRead)
+					comInput.Read(byteData, 0, byteData.Length)
 					comWinKeyer.Write(byteData, 0, byteData.Length)
 				Loop
 			End If
@@ -962,8 +966,9 @@ Public Class frmMorseKeyerEL
 				ReDim byteData(-1)			'Get incoming data from WinKeyer
 
 				Do While comWinKeyer.BytesToRead > 0
-					ReDim Preserve byteData(comWinKeyer.BytesToRead - 1)
-					comWinKeyer.Read(byteData, 0, comWinKeyer.BytesToRead)
+					Dim nRead As Integer = byteData.Length
+					ReDim Preserve byteData(nRead + comWinKeyer.BytesToRead - 1)
+					comWinKeyer.Read(byteData, nRead, byteData.Length - nRead)
 				Loop
 
 				If comInput.IsOpen Then comInput.Write(byteData, 0, byteData.Length)				'Echo to input port if open

@@ -151,6 +151,15 @@ Public Class MainWindowTests
         ClickTool("tsbtnWinKeyer")
         K.WaitForLines(n, "HostClose", "HostOpen")
         Assert.True(K.GetProperty("HostMode"))
+        ' With the port closed no revision code comes: host mode is given up and stays off.
+        K.Run(Sub() K.Form.comWinKeyer.Close())
+        ClickTool("tsbtnWinKeyer")
+        Dim toggle As IAsyncResult = K.Run(Function() K.Form.BeginInvoke(Sub() ClickTool("tsbtnWinKeyer")))
+        K.WaitFor(Function() toggle.IsCompleted, 10, "host mode given up")
+        Assert.False(K.GetProperty("HostMode"))
+        K.Run(Sub() K.Form.comWinKeyer.Open())
+        ClickTool("tsbtnWinKeyer")
+        Assert.True(K.GetProperty("HostMode"))
     End Sub
 
     <Fact>
@@ -198,6 +207,24 @@ Public Class MainWindowTests
         n = K.Lines.Length
         ClickButton("btnMessage02", MouseButtons.Left)
         K.WaitForLines(n, "text:  DL1ABC")
+        ' A message key pressed while typed text is being sent goes after that text.
+        K.WaitFor(Function() CShort(K.GetProperty("CurrentMessage")) = -1, 5, "message ended")
+        n = K.Lines.Length
+        K.Run(Sub()
+                  K.Form.rtbBuffer.Text = "CQ CQ \AR"
+                  K.Form.BeginInvoke(Sub() K.CallForm("rtbBuffer_KeyDown", K.Form.rtbBuffer, New KeyEventArgs(Keys.Enter)))
+                  K.Form.BeginInvoke(Sub() PressKey(Keys.F3))
+              End Sub)
+        K.WaitForLines(n, "text: CQ CQ ", "MergeLetters AR", "text:  E")
+        ' A decrease below 5 wpm sends 5 wpm, and a brace with no closing brace after it is text.
+        n = K.Lines.Length
+        K.Run(Sub()
+                  CurrentProfile.Messages(5).Message = "{SPEED-70}E{SPEEDOFF}"
+                  CurrentProfile.Messages(6).Message = "R} {"
+                  K.Form.BeginInvoke(Sub() K.CallForm("SendMessage", 5S))
+                  K.Form.BeginInvoke(Sub() K.CallForm("SendMessage", 6S))
+              End Sub)
+        K.WaitForLines(n, "BufferedSpeedChange 5", "text: E", "CancelBufferedSpeedChange", "text:  R} {")
     End Sub
 
     Private Function KeyerIsBusy() As Boolean
@@ -271,6 +298,17 @@ Public Class MainWindowTests
                       dlg = K.Run(Function() Application.OpenForms.OfType(Of dlgEditMessage).FirstOrDefault)
                       Return dlg IsNot Nothing AndAlso CBool(K.Run(Function() dlg.Visible))
                   End Function, 10, "dlgEditMessage")
+        ' Dragged by a label, it follows the cursor: the press comes from the label, and the move,
+        ' with the mouse captured, from the dialog.
+        Dim moved As Size = K.Run(Function()
+                                      Dim start As Point = dlg.Location
+                                      Dim raise = Sub(ctrl As Control, strEvent As String, pt As Point) GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+                                      raise(dlg.lblMessage, "OnMouseDown", New Point(5, 5))
+                                      raise(dlg, "OnMouseMove", dlg.PointToClient(dlg.lblMessage.PointToScreen(New Point(25, 15))))
+                                      raise(dlg, "OnMouseUp", Point.Empty)
+                                      Return New Size(dlg.Location.X - start.X, dlg.Location.Y - start.Y)
+                                  End Function)
+        Assert.Equal(New Size(20, 10), moved)
         K.Run(Sub()
                   dlg.MessageLabel = "QRZ"
                   dlg.MessageText = "QRZ DE {MYCALL}"
