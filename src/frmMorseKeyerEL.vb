@@ -91,8 +91,8 @@ Public Class frmMorseKeyerEL
 			If value Then
 				ReDim RcvdData(-1)
 				SendData(WinKeyer_HostOpen)
-				Dim WaitUntil As Date = Now.AddSeconds(2)
-				Do While RcvdData.Length = 0 And Now < WaitUntil				'Wait for WinKeyer revision code
+				Dim sw As Stopwatch = Stopwatch.StartNew
+				Do While RcvdData.Length = 0 And sw.Elapsed.TotalSeconds < 2				'Wait for WinKeyer revision code
 					Application.DoEvents()
 				Loop
 				If RcvdData.Length = 0 Then Exit Property				'No answer (port closed or keyer silent): host mode stays off
@@ -217,7 +217,6 @@ Public Class frmMorseKeyerEL
 			Else
 				byteData(1) = Math.Max(CWspeed - Val(strMacro), 5)
 			End If
-			If byteData(1) < 5 Then byteData(1) = 5
 
 		ElseIf strMacro = "{SPEEDOFF}" Then
 			byteData = WinKeyer_CancelBufferedSpeedChange				 'Return speed to default (or pot)
