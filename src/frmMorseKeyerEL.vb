@@ -6,7 +6,7 @@ Public Class frmMorseKeyerEL
 
 	Private IsStartUp As Boolean = True
 	Private SendingBuffer As Boolean = False
-	Private RepeatMsgNr As Short = -1			 'Message # being sent (-1 = no repeat in progress)
+	Private RepeatMsgNr As Short = NO_MESSAGE			 'Message # being sent (NO_MESSAGE = no repeat in progress)
 	Private SpeedPotSpeed As Integer				 'Current CW speed (wpm) per CW speed pot
 	Private RevisionCode As Byte					 'WinKeyer revision code
 	Private RcvdData() As Byte						 'Data received from WinKeyer
@@ -21,7 +21,7 @@ Public Class frmMorseKeyerEL
 	Private tsbtnOptions As ToolStripButton								  'ToolStrip item: Set options
 	Private tsbtnHelp As ToolStripButton									   'ToolStrip item: Display help
 	Private tsbtnAbout As ToolStripButton	'ToolStrip item: About dialog
-	Private propCurrentMessage As Short = -1
+	Private propCurrentMessage As Short = NO_MESSAGE
 	Private propWinkeyerStatus As Byte
 
 	'   *** Properties available for use in this module ***
@@ -32,7 +32,7 @@ Public Class frmMorseKeyerEL
 		End Get
 		Set(ByVal value As Short)
 			propCurrentMessage = value
-			For nr As Short = 0 To 11
+			For nr As Short = 0 To NR_BUTTONS - 1
 				If nr = value Then
 					MessageButtonColor(nr) = Color.LightPink
 				Else
@@ -318,7 +318,7 @@ Public Class frmMorseKeyerEL
 			tscomboProfile.Text = Profile.Name					'Display current profile name
 
 			Dim nr As Short
-			For nr = 0 To 11
+			For nr = 0 To NR_BUTTONS - 1
 				If IsNothing(Profile.Messages(nr).ButtonLabel) Then
 					msgLabel = ""
 					ToolTip = "This message is not used in this profile."
@@ -470,22 +470,22 @@ Public Class frmMorseKeyerEL
 				Exit Sub
 			End If
 
-			If CurrentMessage <> -1 Then Exit Sub
+			If CurrentMessage <> NO_MESSAGE Then Exit Sub
 
 			RepeatMsgNr = MsgNr						  'Flag repeating message
 
-			Do While RepeatMsgNr <> -1					  'Loop while repeat is on
+			Do While RepeatMsgNr <> NO_MESSAGE					  'Loop while repeat is on
 				Do While WinkeyerIsBusy()				'Wait for WinKeyer to become available
 					Application.DoEvents()
 				Loop
-				If RepeatMsgNr = -1 Then Exit Do		  'Stopped while waiting
+				If RepeatMsgNr = NO_MESSAGE Then Exit Do		  'Stopped while waiting
 
 				SendMessage(MsgNr)						  'Send message
 				TimeDelay(RepeatDelay, True)			   'Pause during repeat delay
 				Application.DoEvents()
 			Loop
 
-			CurrentMessage = -1
+			CurrentMessage = NO_MESSAGE
 
 		Catch Excep As Exception
 			MsgBox(Excep.TargetSite.ToString + ":  " + Excep.Message, MsgBoxStyle.Critical, "UNEXPECTED ERROR!")
@@ -725,8 +725,8 @@ Public Class frmMorseKeyerEL
 	Private Sub StopSending()										  'Clear text buffer, stop current cw, and stop repeat
 		Try
 			rtbBuffer.Text = ""
-			CurrentMessage = -1
-			RepeatMsgNr = -1
+			CurrentMessage = NO_MESSAGE
+			RepeatMsgNr = NO_MESSAGE
 
 			Dim byteData() As Byte = WinKeyer_ClearBuffer
 			SendData(byteData)
@@ -747,7 +747,7 @@ Public Class frmMorseKeyerEL
 			tsbtnCW.BackColor = Color.Yellow					   'Yes.  Set yellow
 		Else
 			tsbtnCW.BackColor = Color.WhiteSmoke					   'No.  Set to background color
-			CurrentMessage = -1										 'Change current message to none
+			CurrentMessage = NO_MESSAGE										 'Change current message to none
 		End If
 
 		If WinkeyerPaddleBreakIn() Then StopSending()	   'if break-in flag is set, cancel current output & buffer
@@ -769,16 +769,16 @@ Public Class frmMorseKeyerEL
 
 
 	Private Sub frmMorseKeyer_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-		Dim FuncKeyNr As Integer = -1
+		Dim FuncKeyNr As Integer = NO_MESSAGE
 		If e.KeyCode = Keys.Escape Then							  'If escape key pressed, stop current and repeated transmissions
 			StopSending()
-			RepeatMsgNr = -1
+			RepeatMsgNr = NO_MESSAGE
 			e.Handled = True
 		ElseIf IsFunctionKey(e, FuncKeyNr, False, False, False) Then		 'Was a function key pressed?
 			If e.Control Then									'Was a function key and the control key pressed?
 				QuickEditMessage(FuncKeyNr)						 'Yes.  Quick edit.
 
-			ElseIf CurrentMessage = -1 Then						   'If not
+			ElseIf CurrentMessage = NO_MESSAGE Then						   'If not
 				If e.Alt Then
 					RepeatMessage(FuncKeyNr)				   'If alt is held, repeat message
 				Else
@@ -787,7 +787,7 @@ Public Class frmMorseKeyerEL
 
 			ElseIf FuncKeyNr = CurrentMessage Then					 'If the same message button is pressed
 				StopSending()										   'Stop all transmissions
-				RepeatMsgNr = -1									   'Set repeat flag to no repeat
+				RepeatMsgNr = NO_MESSAGE									   'Set repeat flag to no repeat
 			End If
 
 			e.Handled = True	   'Mark keypress as handled
@@ -853,7 +853,7 @@ Public Class frmMorseKeyerEL
 				End If
 			End If
 
-			CurrentMessage = -1											  'Set current message to: none
+			CurrentMessage = NO_MESSAGE											  'Set current message to: none
 
 			frmSplash.Close()														  'Close splash screen
 
@@ -862,7 +862,7 @@ Public Class frmMorseKeyerEL
 			Me.Show()																			'Show main screen
 			Me.Location = MainWindowPosition
 			Me.TopMost = AlwaysOnTop
-			RepeatMsgNr = -1														  'Initialize repeat message # to none
+			RepeatMsgNr = NO_MESSAGE														  'Initialize repeat message # to none
 			If ProfilesOkay() Then
 				If ActiveProfile.Length = 0 Then						  'If no active profile has been selected, assign an empty profile
 					CurrentProfile.Initialize()
@@ -986,14 +986,14 @@ Public Class frmMorseKeyerEL
 			StopSending()											  '   Stop sending
 			e.SuppressKeyPress = True										 '   Bypass escape key
 		ElseIf IsFunctionKey(e, FuncKeyNr, False, False, False) Then							   'If function key
-			If CurrentMessage = -1 Then										    'If no message is being sent
+			If CurrentMessage = NO_MESSAGE Then										    'If no message is being sent
 				If e.Alt Then													 'If alt is held, repeat message
 					RepeatMessage(FuncKeyNr)
 				Else																 'otherwise, send message
 					SendMessage(FuncKeyNr)
 				End If
 			ElseIf FuncKeyNr = CurrentMessage Then												'If the same message button is pressed	   
-				RepeatMsgNr = -1									  '   Set repeat flag to no repeat
+				RepeatMsgNr = NO_MESSAGE									  '   Set repeat flag to no repeat
 				StopSending()										  '   Stop all transmissions
 			End If
 			e.SuppressKeyPress = True										  '    Bypass function key press
@@ -1008,7 +1008,7 @@ Public Class frmMorseKeyerEL
 
 	Private Sub rtbBuffer_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles rtbBuffer.KeyPress
 		e.KeyChar = UCase(e.KeyChar)									 'capitalize all keys pressed
-		If RepeatMsgNr <> -1 Then StopSending()						  'Stop sending current message if new key pressed
+		If RepeatMsgNr <> NO_MESSAGE Then StopSending()						  'Stop sending current message if new key pressed
 	End Sub
 
 
@@ -1038,7 +1038,7 @@ Public Class frmMorseKeyerEL
 		pnlMain.Enabled = HostMode
 
 		Dim nr As Short
-		For nr = 0 To 11			'Set message button background color
+		For nr = 0 To NR_BUTTONS - 1			'Set message button background color
 			If nr = CurrentMessage Then
 				MessageButtonColor(nr) = Color.LightPink
 			ElseIf nr = RepeatMsgNr Then

@@ -19,7 +19,8 @@ Module modMorseKeyerEL
    Friend ExitFlag As Boolean
    Friend CurrentProfile As strucProfile
    ''' <summary>
-   ''' Button index given for a key that is not F1 to F12.
+   ''' Button index meaning no message: given for a key that is not F1 to F12, and held while no
+   ''' message is sent or repeated.
    ''' </summary>
    Friend Const NO_MESSAGE As Short = -1
    ''' <summary>
@@ -960,7 +961,7 @@ Module modMorseKeyerEL
          ds.Tables("Profiles").Rows.Add(dr)
          ' All twelve button rows are written, including empty ones, so a saved profile has one
          ' row per button.
-         For i As Integer = 0 To 11
+         For i As Integer = 0 To NR_BUTTONS - 1
             dr = dsProfiles.Tables("Buttons").NewRow
             dr("ProfileName") = Profile.Name
             dr("ButtonNr") = Profile.Messages(i).ButtonNr
