@@ -540,7 +540,7 @@ Public Class frmMorseKeyerEL
 			Dim byteSpace() As Byte = {32}		  'Buffer a space
 			SendData(byteSpace)
 
-			Dim byteSegment() As Byte, byteData() As Byte = {}
+			Dim byteData() As Byte = {}
 			Dim Pos1 As Integer, Pos2 As Integer, segLength As Integer			  'Copy message to byte array
 			Dim strPre As String, strMac As String, strPost As String
 
@@ -555,8 +555,7 @@ Public Class frmMorseKeyerEL
 				strPost = Mid(strMessage, Pos2 + 1)
 
 				byteData = AppendToArray(byteData, strPre)		 'Send text preceeding macro
-				byteSegment = ExpandMacro(strMac)			   'Send macro
-				byteData = AppendToArray(byteData, byteSegment)
+				byteData = AppendToArray(byteData, ExpandMacro(strMac))			'Send macro
 
 				strMessage = strPost					  'Process text after macro 
 			Loop
@@ -715,10 +714,10 @@ Public Class frmMorseKeyerEL
 
 
 	Private Sub SetWinKeyerSpeed(ByVal Speed As Integer)	  'Set WinKeyer speed
-		Dim strBuffer() As Byte = WinKeyer_SetSpeed
-		ReDim Preserve strBuffer(strBuffer.Length)
-		strBuffer(strBuffer.Length - 1) = Speed
-		SendData(strBuffer)
+		Dim byteBuffer() As Byte = WinKeyer_SetSpeed
+		ReDim Preserve byteBuffer(byteBuffer.Length)
+		byteBuffer(byteBuffer.Length - 1) = Speed
+		SendData(byteBuffer)
 	End Sub
 
 
@@ -728,8 +727,7 @@ Public Class frmMorseKeyerEL
 			CurrentMessage = NO_MESSAGE
 			RepeatMsgNr = NO_MESSAGE
 
-			Dim byteData() As Byte = WinKeyer_ClearBuffer
-			SendData(byteData)
+			SendData(WinKeyer_ClearBuffer)
 
 		Catch Excep As Exception
 			MsgBox(Excep.TargetSite.ToString + ":  " + Excep.Message, MsgBoxStyle.Critical, "UNEXPECTED ERROR!")
