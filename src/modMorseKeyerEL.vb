@@ -277,7 +277,7 @@ Module modMorseKeyerEL
 #End Region   'SETUP FILE
 
 #Region "Setup -- Commands"
-   Private Function GetCommand(ByVal strCommandName) As Byte()
+   Private Function GetCommand(ByVal strCommandName As String) As Byte()
       Dim tmpValue As String = ""
       Dim errMsg As String = ""
       Dim tmpBytes As Byte() = {}
@@ -694,9 +694,6 @@ Module modMorseKeyerEL
    ''' </summary>
    Friend Function CreateProfilesFile(Optional ByRef ErrMsg As String = "") As Boolean
       Try
-         Dim bTmp As Byte = 0
-         Dim typ As System.Type = bTmp.GetType
-         Dim qualifiedName As String = typ.AssemblyQualifiedName
          Dim dc As DataColumn
 
          Dim dtProfiles As New DataTable("Profiles")
@@ -1024,22 +1021,21 @@ Module modMorseKeyerEL
    Friend Sub HighlightProsigns(ByRef rtb As RichTextBox)
       Dim oldStart As Integer = rtb.SelectionStart
       Dim oldLength As Integer = rtb.SelectionLength
-      Dim i2 As Integer
-      Dim i1 As Integer = -1
-      i2 = 1
+      Dim SlashPos As Integer
+      Dim StartPos As Integer = 1
       ' Marks each prosign as a backslash plus the two characters after it. InStr is 1-based and
       ' SelectionStart is 0-based, hence the "- 1". In "CQ \AR" the backslash is at 4, so
       ' characters 3 to 5 ("\AR") turn light blue.
-      While InStr(i2, rtb.Text, "\") > 0
-         i1 = InStr(i2, rtb.Text, "\")
-         rtb.SelectionStart = i1 - 1
+      While InStr(StartPos, rtb.Text, "\") > 0
+         SlashPos = InStr(StartPos, rtb.Text, "\")
+         rtb.SelectionStart = SlashPos - 1
          rtb.SelectionLength = 3
          rtb.SelectionBackColor = System.Drawing.Color.LightBlue
          ' Everything after the current prosign is reset to the normal background before the next
          ' search. A highlight left behind from earlier text is therefore cleared unless a later
-         ' pass marks it again. i2 moves on by 3 each time, so the loop always ends.
-         i2 = i1 + 3
-         rtb.SelectionStart = i2 - 1
+         ' pass marks it again. StartPos moves on by 3 each time, so the loop always ends.
+         StartPos = SlashPos + 3
+         rtb.SelectionStart = StartPos - 1
          rtb.SelectionLength = rtb.Text.Length
          rtb.SelectionBackColor = rtb.BackColor
       End While
