@@ -180,7 +180,7 @@ Public Class frmMorseKeyerEL
 			byteData(1) = Val(strMacro)
 
 		ElseIf strMacro Like "{WAIT#}" Or strMacro Like "{WAIT##}" Then
-			ReDim byteData(1)				   'Wait (#) milliseconds
+			ReDim byteData(1)				   'Wait (#) seconds
 			strMacro = Replace(strMacro, "{WAIT", "")
 			strMacro = Replace(strMacro, "}", "")
 			byteData(0) = WinKeyer_Wait(0)
